@@ -72,7 +72,7 @@ Public Class Form1
         On Error Resume Next
         On Error Resume Next
         If InStr(temp, firststr) > 0 And InStr(temp, firststr) > 0 Then
-            Dim i, j As Long '记录位置
+            Dim i, j As Integer '记录位置
             i = InStr(temp, firststr)
             If i = 0 Then
                 GetMemo = ""
