@@ -1,0 +1,40 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class Form1Tests
+    <Fact>
+    Public Sub GetMemoGivesTheTextBetweenItsMarkers()
+        Dim form As New Form1
+        Dim htm$ = "<body >说明<input name=""ver"" value=""1.1""""/>"
+        Assert.Equal("1.1", form.GetMemo(htm, "ver"" value=""", """"""))
+        Assert.Equal("", form.GetMemo(htm, "softname"" value=""", """"""))
+        Assert.Equal("", form.GetMemo(htm, "<body >", "</body>"))
+        form.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub LoadFileGivesBackWhatSaveToFileWrote()
+        Dim form As New Form1
+        Dim path$ = IO.Path.GetTempFileName(), text$ = "更新说明"
+        form.SaveToFile(text, path)
+        Assert.Equal(text, form.LoadFile(path))
+        IO.File.Delete(path)
+        Assert.Equal("", form.LoadFile(path))
+        form.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub OpensWithAnEmptyListWhenTheServerCannotBeReached()
+        Dim probe As New System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port% = CType(probe.LocalEndpoint, System.Net.IPEndPoint).Port
+        probe.Stop()
+        System.Net.WebRequest.DefaultWebProxy = New System.Net.WebProxy("127.0.0.1", port)
+        Dim form As New Form1
+        form.Show()
+        Assert.Equal(New Drawing.Size(105, 278), CType(form.Controls("PictureBox1"), PictureBox).Image.Size)
+        Assert.NotNull(form.Icon)
+        Assert.Empty(CType(form.Controls("ListView1"), ListView).Items)
+        form.Dispose()
+        IO.File.Delete("update.htm")
+    End Sub
+End Class
