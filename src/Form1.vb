@@ -8,6 +8,8 @@ Public Class Form1
         Dim memo$ = GetMemo(htm, "<body >", "<input")
         SaveToFile(memo, "update.htm")
         Dim files$ = GetMemo(htm, "files"" value=""", """""")
+        remotever = GetMemo(htm, "ver"" value=""", """""")
+        softname = GetMemo(htm, "softname"" value=""", """""")
         Dim filelist$() = files.Split("~"c)
         Dim info$, i%
         For i = 0 To UBound(filelist)
