@@ -24,11 +24,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub OpensWithAnEmptyListWhenTheServerCannotBeReached()
-        Dim probe As New System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port% = CType(probe.LocalEndpoint, System.Net.IPEndPoint).Port
-        probe.Stop()
-        System.Net.WebRequest.DefaultWebProxy = New System.Net.WebProxy("127.0.0.1", port)
+        System.Net.WebRequest.DefaultWebProxy = New System.Net.WebProxy("127.0.0.1", FreePort())
         Dim form As New Form1
         form.Show()
         Assert.Equal(New Drawing.Size(105, 278), CType(form.Controls("PictureBox1"), PictureBox).Image.Size)

@@ -1,0 +1,70 @@
+Public Class UpdateJobTests
+    Private Shared ReadOnly Served$() = {"keywords.ini", "readme.txt"}
+
+    Private Shared Function ShowForm() As Form1
+        UseStandInServer()
+        ShowForm = New Form1
+        ShowForm.Show()
+    End Function
+
+    Private Shared Function Rows(form As Form1) As ListViewItem()
+        Return CType(form.Controls("ListView1"), ListView).Items.Cast(Of ListViewItem).ToArray
+    End Function
+
+    <Fact>
+    Public Sub ListsTheServedFilesOnStart()
+        Dim form = ShowForm()
+        Assert.Equal(Served, Rows(form).Select(Function(row) row.Text))
+        For Each row In Rows(form)
+            Assert.Equal("\", row.SubItems(1).Text)
+            Assert.Equal("http://www.softvendor.example/update/baidukey/" & row.Text, row.Tag)
+        Next
+        Assert.Contains("更新说明", IO.File.ReadAllText("update.htm", Text.Encoding.Default))
+        form.Dispose()
+        IO.File.Delete("update.htm")
+    End Sub
+
+    <Fact>
+    Public Sub UpdateFetchesTheFilesAndStoresTheVersion()
+        Dim form = ShowForm()
+        Dim listed = Rows(form)
+        Dim closer As New Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot form).ToList.ForEach(Sub(f) f.Close())
+        closer.Start()
+        CType(form.Controls("Button2"), Button).PerformClick()
+        closer.Dispose()
+        For Each row In listed
+            Dim fetched$ = IO.Path.Combine(Application.StartupPath, row.Text)
+            Dim bytes = IO.File.ReadAllBytes(IO.Path.Combine(Www, row.Text))
+            Assert.Equal(bytes, IO.File.ReadAllBytes(fetched))
+            Assert.Equal(bytes.Length.ToString, row.SubItems(2).Text)
+            Assert.Equal("已经完成", row.SubItems(3).Text)
+            IO.File.Delete(fetched)
+        Next
+        Dim regPath = GetType(Form1).GetField("RegPath", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)
+        Using key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(regPath, True)
+            Assert.Equal("1.1", key.GetValue("ver"))
+            key.DeleteValue("ver")
+        End Using
+        Assert.True(form.IsDisposed)
+        IO.File.Delete("update.htm")
+    End Sub
+
+    <Fact>
+    Public Sub SkipStartsTheMainProgram()
+        Dim form = ShowForm()
+        Dim program$ = IO.Path.Combine(Application.StartupPath, "Main.exe"), mark$ = program & ".ran"
+        IO.File.WriteAllText(program, "#!/bin/sh" & vbLf & "touch '" & mark & "'" & vbLf)
+        Process.Start("chmod", "+x " & program).WaitForExit()
+        CType(form.Controls("Button1"), Button).PerformClick()
+        For wait% = 1 To 100
+            If IO.File.Exists(mark) Then Exit For
+            Threading.Thread.Sleep(50)
+        Next
+        Assert.True(IO.File.Exists(mark))
+        Assert.True(form.IsDisposed)
+        IO.File.Delete(program)
+        IO.File.Delete(mark)
+        IO.File.Delete("update.htm")
+    End Sub
+End Class
