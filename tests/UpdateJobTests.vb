@@ -14,8 +14,9 @@ Public Class UpdateJobTests
     <Fact>
     Public Sub ListsTheServedFilesOnStart()
         Dim form = ShowForm()
-        Assert.Equal(Served, Rows(form).Select(Function(row) row.Text))
-        For Each row In Rows(form)
+        Dim listed = Rows(form)
+        Assert.Equal(Served, listed.Select(Function(row) row.Text))
+        For Each row In listed
             Assert.Equal("\", row.SubItems(1).Text)
             Assert.Equal("http://www.softvendor.example/update/baidukey/" & row.Text, row.Tag)
         Next
