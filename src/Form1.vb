@@ -6,7 +6,7 @@ Public Class Form1
         On Error Resume Next
         Dim htm$ = GetHttpPage("http://www.softvendor.example/update/baidukey/ver.htm", "gb2312")
         Dim memo$ = GetMemo(htm, "<body >", "<input")
-        SaveToFile(memo, "update.htm")
+        SaveToFile(memo, Application.StartupPath & "\update.htm")
         Dim files$ = GetMemo(htm, "files"" value=""", """""")
         remotever = GetMemo(htm, "ver"" value=""", """""")
         softname = GetMemo(htm, "softname"" value=""", """""")
@@ -118,7 +118,7 @@ Public Class Form1
         myUserKey = Microsoft.Win32.Registry.CurrentUser
         MyRegKey = myUserKey.OpenSubKey(RegPath, True)
         If MyRegKey Is Nothing Then
-            myUserKey.CreateSubKey(RegPath)
+            myUserKey.CreateSubKey(RegPath).Close()
             MyRegKey = myUserKey.OpenSubKey(RegPath, True)
         End If
         MyRegKey.SetValue("ver", remotever)

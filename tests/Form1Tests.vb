@@ -31,6 +31,6 @@ Public Class Form1Tests
         Assert.NotNull(form.Icon)
         Assert.Empty(CType(form.Controls("ListView1"), ListView).Items)
         form.Dispose()
-        IO.File.Delete("update.htm")
+        IO.File.Delete(IO.Path.Combine(Application.StartupPath, "update.htm"))
     End Sub
 End Class

@@ -1,5 +1,6 @@
 Public Class UpdateJobTests
     Private Shared ReadOnly Served$() = {"keywords.ini", "readme.txt"}
+    Private Shared ReadOnly Notes$ = IO.Path.Combine(Application.StartupPath, "update.htm")
 
     Private Shared Function ShowForm() As Form1
         UseStandInServer()
@@ -20,9 +21,9 @@ Public Class UpdateJobTests
             Assert.Equal("\", row.SubItems(1).Text)
             Assert.Equal("http://www.softvendor.example/update/baidukey/" & row.Text, row.Tag)
         Next
-        Assert.Contains("更新说明", IO.File.ReadAllText("update.htm", Text.Encoding.Default))
+        Assert.Contains("更新说明", IO.File.ReadAllText(Notes, Text.Encoding.Default))
         form.Dispose()
-        IO.File.Delete("update.htm")
+        IO.File.Delete(Notes)
     End Sub
 
     <Fact>
@@ -48,7 +49,7 @@ Public Class UpdateJobTests
             key.DeleteValue("ver")
         End Using
         Assert.True(form.IsDisposed)
-        IO.File.Delete("update.htm")
+        IO.File.Delete(Notes)
     End Sub
 
     <Fact>
@@ -66,6 +67,6 @@ Public Class UpdateJobTests
         Assert.True(form.IsDisposed)
         IO.File.Delete(program)
         IO.File.Delete(mark)
-        IO.File.Delete("update.htm")
+        IO.File.Delete(Notes)
     End Sub
 End Class
