@@ -104,12 +104,13 @@ Public Class Form1
         Button2.Enabled = False
         Prog.Visible = True
         Dim i%, url$
+        Dim ok As Boolean = True
         For i = 0 To ListView1.Items.Count - 1
             url = ListView1.Items(i).Tag
             Dim path$
             path = Application.StartupPath & ListView1.Items(i).SubItems(1).Text
             path = Replace(path, "\\", "\") & ListView1.Items(i).Text.Trim
-            DownloadFile(url, path, ListView1, i)
+            If Not DownloadFile(url, path, ListView1, i) Then ok = False
             Application.DoEvents()
         Next
 
@@ -121,17 +122,21 @@ Public Class Form1
             myUserKey.CreateSubKey(RegPath).Close()
             MyRegKey = myUserKey.OpenSubKey(RegPath, True)
         End If
-        MyRegKey.SetValue("ver", remotever)
+        If ok Then MyRegKey.SetValue("ver", remotever)
         MyRegKey.Close()
         myUserKey.Close()
 
 
-        MsgBox("更新成功", MsgBoxStyle.Information, "提示")
+        If ok And Err.Number = 0 Then
+            MsgBox("更新成功", MsgBoxStyle.Information, "提示")
+        Else
+            MsgBox("更新失败", MsgBoxStyle.Critical, "提示")
+        End If
         Shell(Application.StartupPath & "\" & softname, vbNormalFocus)
         Button1.Enabled = True
         Me.Dispose()
     End Sub
-    Sub DownloadFile(ByVal URL As String, ByVal Filename As String, ByVal lstview As System.Windows.Forms.ListView, ByVal loopno As Integer)
+    Function DownloadFile(ByVal URL As String, ByVal Filename As String, ByVal lstview As System.Windows.Forms.ListView, ByVal loopno As Integer) As Boolean
         On Error Resume Next
         Dim myHttpWebRequest As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(URL)
         Dim myhttpWebResponse As System.Net.HttpWebResponse = myHttpWebRequest.GetResponse()
@@ -140,7 +145,8 @@ Public Class Form1
         lstview.Items(loopno).SubItems.Add("正在下载")
         Me.Prog.Maximum = contentlen
         Dim sreamsingle As System.IO.Stream = myhttpWebResponse.GetResponseStream()
-        Dim sreamsave As New System.IO.FileStream(Filename, IO.FileMode.Create)
+        Dim sreamsave As System.IO.FileStream
+        If sreamsingle IsNot Nothing Then sreamsave = New System.IO.FileStream(Filename, IO.FileMode.Create)
         Dim sum As Long = 0
         Dim nSize As Integer
         Dim Buffer(1024) As Byte
@@ -150,13 +156,15 @@ Public Class Form1
             Application.DoEvents()
             sreamsave.Write(Buffer, 0, nSize)
             Me.Prog.Value = sum
+            nSize = 0 '读取出错时结束循环
             nSize = sreamsingle.Read(Buffer, 0, Buffer.Length)
         Loop
+        DownloadFile = (Err.Number = 0 And sum = contentlen)
         lstview.Items(loopno).SubItems.RemoveAt(3)
-        lstview.Items(loopno).SubItems.Add("已经完成")
+        lstview.Items(loopno).SubItems.Add(IIf(DownloadFile, "已经完成", "下载失败"))
         sreamsave.Close()
         sreamsingle.Close()
-    End Sub
+    End Function
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         On Error Resume Next

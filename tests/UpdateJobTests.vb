@@ -12,6 +12,15 @@ Public Class UpdateJobTests
         Return CType(form.Controls("ListView1"), ListView).Items.Cast(Of ListViewItem).ToArray
     End Function
 
+    ' Runs the action, closing each message box that it shows.
+    Private Shared Sub ClosingMessageBoxes(form As Form, action As Action)
+        Dim closer As New Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot form).ToList.ForEach(Sub(f) f.Close())
+        closer.Start()
+        action()
+        closer.Dispose()
+    End Sub
+
     <Fact>
     Public Sub ListsTheServedFilesOnStart()
         Dim form = ShowForm()
@@ -30,11 +39,7 @@ Public Class UpdateJobTests
     Public Sub UpdateFetchesTheFilesAndStoresTheVersion()
         Dim form = ShowForm()
         Dim listed = Rows(form)
-        Dim closer As New Timer With {.Interval = 200}
-        AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot form).ToList.ForEach(Sub(f) f.Close())
-        closer.Start()
-        CType(form.Controls("Button2"), Button).PerformClick()
-        closer.Dispose()
+        ClosingMessageBoxes(form, AddressOf CType(form.Controls("Button2"), Button).PerformClick)
         For Each row In listed
             Dim fetched$ = IO.Path.Combine(Application.StartupPath, row.Text)
             Dim bytes = IO.File.ReadAllBytes(IO.Path.Combine(Www, row.Text))
@@ -49,6 +54,40 @@ Public Class UpdateJobTests
             key.DeleteValue("ver")
         End Using
         Assert.True(form.IsDisposed)
+        IO.File.Delete(Notes)
+    End Sub
+
+    <Fact>
+    Public Sub UpdateReportsFailedDownloadsAndKeepsTheOldFileAndVersion()
+        Dim form = ShowForm()
+        Dim listed = Rows(form)
+        Dim kept$ = IO.Path.Combine(Application.StartupPath, listed(0).Text)
+        IO.File.WriteAllText(kept, "old")
+        ' The first file gets no answer; the second breaks off part way.
+        Dim broken As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        broken.Start()
+        Dim server As New Threading.Thread(
+            Sub()
+                For Each answer In {"", "HTTP/1.1 200 OK" & vbCrLf & "Content-Length: 100000" & vbCrLf & vbCrLf & New String("x"c, 3000)}
+                    Dim client = broken.AcceptSocket()
+                    client.Receive(New Byte(4095) {})
+                    client.Send(Text.Encoding.ASCII.GetBytes(answer))
+                    client.LingerState = New Net.Sockets.LingerOption(True, 0)
+                    client.Close()
+                Next
+            End Sub)
+        server.Start()
+        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("127.0.0.1", CType(broken.LocalEndpoint, Net.IPEndPoint).Port)
+        Dim regPath = GetType(Form1).GetField("RegPath", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey(regPath).DeleteValue("ver", False)
+        ClosingMessageBoxes(form, AddressOf CType(form.Controls("Button2"), Button).PerformClick)
+        broken.Stop()
+        Assert.Equal("old", IO.File.ReadAllText(kept))
+        Assert.All(listed, Sub(row) Assert.Equal("下载失败", row.SubItems(3).Text))
+        Assert.Null(Microsoft.Win32.Registry.CurrentUser.OpenSubKey(regPath)?.GetValue("ver"))
+        For Each row In listed
+            IO.File.Delete(IO.Path.Combine(Application.StartupPath, row.Text))
+        Next
         IO.File.Delete(Notes)
     End Sub
 
