@@ -5,6 +5,10 @@ Public Class Form1
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         On Error Resume Next
         Dim htm$ = GetHttpPage("http://www.softvendor.example/update/baidukey/ver.htm", "gb2312")
+        If htm = "" Then
+            MsgBox("无法连接更新服务器", MsgBoxStyle.Exclamation, "提示")
+            Button2.Enabled = False
+        End If
         Dim memo$ = GetMemo(htm, "<body >", "<input")
         SaveToFile(memo, Application.StartupPath & "\update.htm")
         Dim files$ = GetMemo(htm, "files"" value=""", """""")

@@ -21,16 +21,4 @@ Public Class Form1Tests
         Assert.Equal("", form.LoadFile(path))
         form.Dispose()
     End Sub
-
-    <Fact>
-    Public Sub OpensWithAnEmptyListWhenTheServerCannotBeReached()
-        System.Net.WebRequest.DefaultWebProxy = New System.Net.WebProxy("127.0.0.1", FreePort())
-        Dim form As New Form1
-        form.Show()
-        Assert.Equal(New Drawing.Size(105, 278), CType(form.Controls("PictureBox1"), PictureBox).Image.Size)
-        Assert.NotNull(form.Icon)
-        Assert.Empty(CType(form.Controls("ListView1"), ListView).Items)
-        form.Dispose()
-        IO.File.Delete(IO.Path.Combine(Application.StartupPath, "update.htm"))
-    End Sub
 End Class

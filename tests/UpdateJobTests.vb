@@ -22,6 +22,19 @@ Public Class UpdateJobTests
     End Sub
 
     <Fact>
+    Public Sub OpensWithAnEmptyListWhenTheServerCannotBeReached()
+        System.Net.WebRequest.DefaultWebProxy = New System.Net.WebProxy("127.0.0.1", FreePort())
+        Dim form As New Form1
+        ClosingMessageBoxes(form, AddressOf form.Show)
+        Assert.Equal(New Drawing.Size(105, 278), CType(form.Controls("PictureBox1"), PictureBox).Image.Size)
+        Assert.NotNull(form.Icon)
+        Assert.Empty(Rows(form))
+        Assert.False(CType(form.Controls("Button2"), Button).Enabled)
+        form.Dispose()
+        IO.File.Delete(Notes)
+    End Sub
+
+    <Fact>
     Public Sub ListsTheServedFilesOnStart()
         Dim form = ShowForm()
         Dim listed = Rows(form)
