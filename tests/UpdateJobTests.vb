@@ -12,6 +12,11 @@ Public Class UpdateJobTests
         Return CType(form.Controls("ListView1"), ListView).Items.Cast(Of ListViewItem).ToArray
     End Function
 
+    ' The registry key under which Form1 stores the version.
+    Private Shared Function KeyOf$(form As Form1)
+        Return GetType(Form1).GetField("RegPath", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)
+    End Function
+
     ' Runs the action, closing each message box that it shows.
     Private Shared Sub ClosingMessageBoxes(form As Form, action As Action)
         Dim closer As New Timer With {.Interval = 200}
@@ -61,7 +66,7 @@ Public Class UpdateJobTests
             Assert.Equal("已经完成", row.SubItems(3).Text)
             IO.File.Delete(fetched)
         Next
-        Dim regPath = GetType(Form1).GetField("RegPath", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)
+        Dim regPath = KeyOf(form)
         Using key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(regPath, True)
             Assert.Equal("1.1", key.GetValue("ver"))
             key.DeleteValue("ver")
@@ -91,7 +96,7 @@ Public Class UpdateJobTests
             End Sub)
         server.Start()
         Net.WebRequest.DefaultWebProxy = New Net.WebProxy("127.0.0.1", CType(broken.LocalEndpoint, Net.IPEndPoint).Port)
-        Dim regPath = GetType(Form1).GetField("RegPath", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)
+        Dim regPath = KeyOf(form)
         Microsoft.Win32.Registry.CurrentUser.CreateSubKey(regPath).DeleteValue("ver", False)
         ClosingMessageBoxes(form, AddressOf CType(form.Controls("Button2"), Button).PerformClick)
         broken.Stop()
