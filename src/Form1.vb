@@ -76,8 +76,7 @@ Public Class Form1
     End Function
     Function GetMemo(ByVal temp, ByVal firststr, ByVal endstr) As String
         On Error Resume Next
-        On Error Resume Next
-        If InStr(temp, firststr) > 0 And InStr(temp, firststr) > 0 Then
+        If InStr(temp, firststr) > 0 Then
             Dim i, j As Integer '记录位置
             i = InStr(temp, firststr)
             If i = 0 Then
