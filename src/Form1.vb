@@ -147,26 +147,26 @@ Public Class Form1
         lstview.Items(loopno).SubItems.Add(contentlen)
         lstview.Items(loopno).SubItems.Add("正在下载")
         Me.Prog.Maximum = contentlen
-        Dim sreamsingle As System.IO.Stream = myhttpWebResponse.GetResponseStream()
-        Dim sreamsave As System.IO.FileStream
-        If sreamsingle IsNot Nothing Then sreamsave = New System.IO.FileStream(Filename, IO.FileMode.Create)
+        Dim responseStream As System.IO.Stream = myhttpWebResponse.GetResponseStream()
+        Dim saveStream As System.IO.FileStream
+        If responseStream IsNot Nothing Then saveStream = New System.IO.FileStream(Filename, IO.FileMode.Create)
         Dim sum As Long = 0
         Dim nSize As Integer
         Dim Buffer(1024) As Byte
-        nSize = sreamsingle.Read(Buffer, 0, Buffer.Length)
+        nSize = responseStream.Read(Buffer, 0, Buffer.Length)
         Do While nSize > 0
             sum = nSize + sum
             Application.DoEvents()
-            sreamsave.Write(Buffer, 0, nSize)
+            saveStream.Write(Buffer, 0, nSize)
             Me.Prog.Value = sum
             nSize = 0 '读取出错时结束循环
-            nSize = sreamsingle.Read(Buffer, 0, Buffer.Length)
+            nSize = responseStream.Read(Buffer, 0, Buffer.Length)
         Loop
         DownloadFile = (Err.Number = 0 And sum = contentlen)
         lstview.Items(loopno).SubItems.RemoveAt(3)
         lstview.Items(loopno).SubItems.Add(IIf(DownloadFile, "已经完成", "下载失败"))
-        sreamsave.Close()
-        sreamsingle.Close()
+        saveStream.Close()
+        responseStream.Close()
     End Function
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
