@@ -31,7 +31,7 @@ Public Class Form1
             Dim fs As IO.FileStream
             fs = IO.File.Create(FileName)
             Dim b() As Byte
-            b = System.Text.Encoding.Default.GetBytes(Content.ToCharArray)
+            b = System.Text.Encoding.Default.GetBytes(Content)
             fs.Write(b, 0, b.Length)
             fs.Close()
             fs = Nothing
@@ -43,8 +43,7 @@ Public Class Form1
     Function GetHttpPage(ByVal url As String, ByVal encode As String, Optional ByVal trytime As Integer = 0) As String
         On Error Resume Next
         Dim req As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(url)
-        Dim reqCookie As New System.Net.CookieContainer()
-        req.CookieContainer = reqCookie
+        req.CookieContainer = New System.Net.CookieContainer()
         req.UserAgent = "Mozilla/4.0 (compatible; MSIE 9.0; Windows NT 6.1; SV1; Maxthon)"
         If trytime = 0 Then trytime = 10
         req.Timeout = trytime * 1000
@@ -64,11 +63,9 @@ Public Class Form1
             fs = IO.File.Open(FileName, IO.FileMode.Open)
             Dim b(fs.Length - 1) As Byte
             fs.Read(b, 0, fs.Length)
-            Dim ss As System.Text.Encoding
-            ss = System.Text.Encoding.Default
             fs.Close()
             fs = Nothing
-            LoadFile = New String(ss.GetChars(b))
+            LoadFile = New String(System.Text.Encoding.Default.GetChars(b))
         Catch ex As Exception
             LoadFile = ""
             Exit Function

@@ -66,8 +66,7 @@ Public Class UpdateJobTests
             Assert.Equal("已经完成", row.SubItems(3).Text)
             IO.File.Delete(fetched)
         Next
-        Dim regPath = KeyOf(form)
-        Using key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(regPath, True)
+        Using key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(KeyOf(form), True)
             Assert.Equal("1.1", key.GetValue("ver"))
             key.DeleteValue("ver")
         End Using
